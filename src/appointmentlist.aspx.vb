@@ -105,17 +105,18 @@ Public Class AppointmentList
             If dtAppointmenitDetails IsNot Nothing AndAlso dtAppointmenitDetails.Rows.Count > 0 Then
                 grdproced.DataSource = dtAppointmenitDetails
                 grdproced.DataBind()
-                ' The selector depends on the client ID generated under DoctorContentPlaceHolder.
-                ' Renaming that placeholder or divMessage breaks the show and hide.
-                _genFun.RunScript(Me, "  $('#DoctorContentPlaceHolder_divMessage').css('display', 'none');", True)
+                ' The selector matches the end of the client ID, which ASP.NET and Mono both end in
+                ' DoctorContentPlaceHolder_divMessage. Renaming that placeholder or divMessage breaks
+                ' the show and hide.
+                _genFun.RunScript(Me, "  $('[id$=DoctorContentPlaceHolder_divMessage]').css('display', 'none');", True)
             Else
                 grdproced.DataSource = Nothing
                 grdproced.DataBind()
                 divMessage.Visible = True
-                _genFun.RunScript(Me, "  $('#DoctorContentPlaceHolder_divMessage').css('display', 'block');", True)
+                _genFun.RunScript(Me, "  $('[id$=DoctorContentPlaceHolder_divMessage]').css('display', 'block');", True)
                 ' With no rows there is nothing to convert, so the button is disabled on the
                 ' client.
-                _genFun.RunScript(Me, "  $('#DoctorContentPlaceHolder_btnConvert').attr('disabled','disabled');", True)
+                _genFun.RunScript(Me, "  $('[id$=DoctorContentPlaceHolder_btnConvert]').attr('disabled','disabled');", True)
             End If
 
         Catch ex As Exception

@@ -6,6 +6,7 @@ Imports System.Web.UI.WebControls
 Namespace ASP
 Public Class op_appointmentlist_aspx
     Inherits Global.AppointmentList
+    Implements Global.System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
     Private Shared __stringResource As Object
