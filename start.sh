@@ -22,7 +22,7 @@ stop
 bash deps.sh
 PGBIN=$(ls -d /usr/lib/postgresql/*/bin | sort -V | tail -n 1)
 
-dotnet build src/App.vbproj -nologo -v quiet
+dotnet build src/App.vbproj -nologo -v quiet -clp:ErrorsOnly
 mkdir -p "$RUN/site/bin" "$RUN/site/Scripts" "$RUN/nginx"
 cp -r site/. "$RUN/site/"
 cp src/bin/Debug/net48/*.dll "$RUN/site/bin/"
