@@ -30,7 +30,8 @@ cp /usr/share/javascript/jquery/jquery.min.js "$RUN/site/Scripts/"
 sed -i "s/Port=5433;/Port=$PG_PORT;/" "$RUN/site/Web.config"
 
 if [ ! -f "$PGDATA/PG_VERSION" ]; then
-    mkdir -p "$PGDATA" && [ ${#AS[@]} = 0 ] || chown postgres: "$PGDATA"
+    mkdir -p "$PGDATA"
+    if [ ${#AS[@]} -gt 0 ]; then chown postgres: "$PGDATA"; fi
     "${AS[@]}" "$PGBIN/initdb" -D "$PGDATA" -U op --auth=trust -E UTF8 >/dev/null
     NEW=1
 fi
