@@ -101,6 +101,7 @@ Namespace Cylaza.Mediware.CAS.Core
         ''' visit of the doctor holds that day, and a blocked token throw an exception whose inner
         ''' exception's message is Validation, DuplicateToken or BlockedToken. A visit whose MRD
         ''' number is not the patient's takes the next yearly serial, which the patient then keeps.
+        ''' visitDto, the last visit the page built, is one of the list or not to be saved: it is not read.
         ''' </summary>
         Public Function SaveRevisitList(ByVal visitDto As VisitDto, ByVal visits As List(Of VisitDto)) As Boolean
             Using connection = DataAccess.Connect(), transaction = connection.BeginTransaction()
