@@ -7,6 +7,7 @@ set -e
 cd "$(dirname "$0")"
 RUN=$(realpath -m "${RUN:-.run}")
 WEB_PORT=${WEB_PORT:-8080} PG_PORT=${PG_PORT:-5433} FCGI_PORT=${FCGI_PORT:-9000}
+[ "$1" = stop ] || bash deps.sh
 PGBIN=$(ls -d /usr/lib/postgresql/*/bin 2>/dev/null | sort -V | tail -n 1)
 # PostgreSQL won't run as root: then its folder is one that the postgres user owns.
 if [ "$(id -u)" = 0 ]; then PGDATA=/var/lib/postgresql/op-$PG_PORT; AS=(runuser -u postgres --); else PGDATA=$RUN/pg; AS=(); fi
@@ -19,8 +20,6 @@ stop() {
 }
 if [ "$1" = stop ]; then stop; exit 0; fi
 stop
-bash deps.sh
-PGBIN=$(ls -d /usr/lib/postgresql/*/bin | sort -V | tail -n 1)
 
 dotnet build src/App.vbproj -nologo -v quiet -clp:ErrorsOnly
 mkdir -p "$RUN/site/bin" "$RUN/site/Scripts" "$RUN/nginx"
