@@ -472,8 +472,8 @@ Public Class AppointmentList
             End If
         Catch ex As Exception
             ' The inner exception's message serves as an error code. Validation shows the outer
-            ' message, DuplicateToken and BlockedToken show fixed warnings, and any other error is
-            ' only logged.
+            ' message, DuplicateToken and BlockedToken show fixed warnings, and any other error says
+            ' that the conversion failed. Every error is logged.
             If Not IsNothing(ex.InnerException) Then
                 If ex.InnerException.Message = "Validation" Then
                     RunScript("ShowError('Warning','" & HttpUtility.JavaScriptStringEncode(ex.Message) & "');$('#cmbPaymentType').removeAttr('disabled');", True)
@@ -485,6 +485,9 @@ Public Class AppointmentList
                     RunScript("ShowError('Warning','Token Blocked');", True)
                 End If
 
+            End If
+            If IsNothing(ex.InnerException) OrElse Array.IndexOf({"Validation", "DuplicateToken", "BlockedToken"}, ex.InnerException.Message) < 0 Then
+                RunScript("ShowError('Warning','Visit conversion failed');", True)
             End If
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             SaveVisit = False

@@ -34,8 +34,13 @@ Public Class AppointmentListPageTests
         Assert.Contains(">Token", visitor.Html)
         Assert.Equal("Y", visitor.FieldValue("hidGST"))
 
-        TestDb.Execute("UPDATE opsettings SET opc_tokenortime = 'N'")
-        Assert.Contains("09:15", Browser.SignedIn().Html)
+        TestDb.Execute("UPDATE opsettings SET opc_tokenortime = 'N'; UPDATE doctor SET doc_name = 'Dr. <i>Asha</i>' WHERE do_code = 'D01';
+            UPDATE patient SET ptc_name = 'Anil <b>Joseph</b>', ptc_add1 = '12 <u>Beach</u> Road' WHERE pt_no = 'P1001'")
+        Dim html = Browser.SignedIn().Html
+        Assert.Contains("09:15", html)
+        Assert.Contains("Anil &lt;b&gt;Joseph&lt;/b&gt;", html)
+        Assert.Contains("Dr. &lt;i&gt;Asha&lt;/i&gt;", html)
+        Assert.Contains("12 &lt;u&gt;Beach&lt;/u&gt; Road", html)
     End Sub
 
     <Fact>

@@ -314,8 +314,8 @@ Public Class op_appointmentlist_aspx
     Public Sub __DataBind__control11(ByVal sender As Object, ByVal e As EventArgs)
         Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
         Dim Container As RepeaterItem = CType(target.BindingContainer, RepeaterItem)
-        target.SetDataBoundString(0, System.Convert.ToString(Container.DataItem("PTC_NAME"), System.Globalization.CultureInfo.CurrentCulture))
-        target.SetDataBoundString(1, System.Convert.ToString(Container.DataItem("doc_name"), System.Globalization.CultureInfo.CurrentCulture))
+        target.SetDataBoundString(0, System.Web.HttpUtility.HtmlEncode(System.Convert.ToString(Container.DataItem("PTC_NAME"), System.Globalization.CultureInfo.CurrentCulture)))
+        target.SetDataBoundString(1, System.Web.HttpUtility.HtmlEncode(System.Convert.ToString(Container.DataItem("doc_name"), System.Globalization.CultureInfo.CurrentCulture)))
     End Sub
 
     <DebuggerNonUserCode()>
@@ -355,7 +355,7 @@ Public Class op_appointmentlist_aspx
     Public Sub __DataBind__control13(ByVal sender As Object, ByVal e As EventArgs)
         Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
         Dim Container As RepeaterItem = CType(target.BindingContainer, RepeaterItem)
-        target.SetDataBoundString(0, System.Convert.ToString(Container.DataItem("PTC_ADD1"), System.Globalization.CultureInfo.CurrentCulture))
+        target.SetDataBoundString(0, System.Web.HttpUtility.HtmlEncode(System.Convert.ToString(Container.DataItem("PTC_ADD1"), System.Globalization.CultureInfo.CurrentCulture)))
         target.SetDataBoundString(1, System.Convert.ToString(IIf(hdntimeortoken.Value = "Y", Container.DataItem("don_token"), Container.DataItem("PTD_DATETIME")), System.Globalization.CultureInfo.CurrentCulture))
     End Sub
 
