@@ -90,20 +90,20 @@ Public Class AppointmentList
     ''' </summary>
     Private Sub GetAppointmentDetails()
         Try
-            Dim dtAppointmenitDetails = New DataTable
+            Dim dtAppointmentDetails = New DataTable
             Dim objRegBLL As New RegistrationBLL
             Dim dtDoc As New DataTable
             Dim objDoc As New DoctorBLL
             Dim ddlsession As New DropDownList
             Dim appdate As Date
             _genFun.ConvertToDate(txtAppDate.Value, appdate, "dd/MM/yyyy")
-            dtAppointmenitDetails = objRegBLL.GetAdvanceBookedPatientList(appdate, CStr(Session("HoCode")), "", hidDocCode.Value.Trim(), "")
+            dtAppointmentDetails = objRegBLL.GetAdvanceBookedPatientList(appdate, CStr(Session("HoCode")), "", hidDocCode.Value.Trim(), "")
             ' The list is sorted by session code, then by token. ToTable(True) then drops rows
             ' that are identical in every column.
-            dtAppointmenitDetails.DefaultView.Sort = " CS_CODE  ,don_token"
-            dtAppointmenitDetails = dtAppointmenitDetails.DefaultView.ToTable(True)
-            If dtAppointmenitDetails IsNot Nothing AndAlso dtAppointmenitDetails.Rows.Count > 0 Then
-                grdproced.DataSource = dtAppointmenitDetails
+            dtAppointmentDetails.DefaultView.Sort = " CS_CODE  ,don_token"
+            dtAppointmentDetails = dtAppointmentDetails.DefaultView.ToTable(True)
+            If dtAppointmentDetails IsNot Nothing AndAlso dtAppointmentDetails.Rows.Count > 0 Then
+                grdproced.DataSource = dtAppointmentDetails
                 grdproced.DataBind()
                 ' The selector matches the end of the client ID, which ASP.NET and Mono both end in
                 ' DoctorContentPlaceHolder_divMessage. Renaming that placeholder or divMessage breaks
@@ -241,7 +241,7 @@ Public Class AppointmentList
         Dim appslNo As String
         Dim dAppdate As Date
         Dim cris As Criteria
-        Dim dtAppointmenitDetails As DataTable
+        Dim dtAppointmentDetails As DataTable
         Dim objAppointmentBLL As AppointmentBLL
         Dim blnSave As Boolean = False
         Dim telecons As String = "N"
@@ -295,7 +295,7 @@ Public Class AppointmentList
             lstReceiptDto = New List(Of ReceiptDTO)
             lstVisitDto = New List(Of VisitDto)
             cris = New Criteria
-            dtAppointmenitDetails = New DataTable
+            dtAppointmentDetails = New DataTable
             objAppointmentBLL = New AppointmentBLL
             telecons = "N"
             blnSave = False
@@ -326,9 +326,9 @@ Public Class AppointmentList
                         ' and the catch block abandons the whole batch.
                         cris.Add("ApBk_SLNO", "=", bkslno, "And")
                         cris.Add("ApBk_LocalHospitalCode", "=", Session("HoCode"), "")
-                        dtAppointmenitDetails = objAppointmentBLL.RetrieveAsDt(cris)
-                        If dtAppointmenitDetails.Rows.Count > 0 Then
-                            telecons = dtAppointmenitDetails.Rows(0).Item("ADC_TELECONSULT").ToString()
+                        dtAppointmentDetails = objAppointmentBLL.RetrieveAsDt(cris)
+                        If dtAppointmentDetails.Rows.Count > 0 Then
+                            telecons = dtAppointmentDetails.Rows(0).Item("ADC_TELECONSULT").ToString()
                             objVisitDto.telecons = telecons
                         End If
                     End If
@@ -336,22 +336,22 @@ Public Class AppointmentList
                     doccode = ""
                     objHospitalSettingsDto = _SettingsBLL.GetHospitalSettings()
                     With objVisitDto
-                        _genFun.ConvertToDate(dtAppointmenitDetails.Rows(0).Item("APBK_CAPPDATE"), appdate, "dd/MM/yyyy")
+                        _genFun.ConvertToDate(dtAppointmentDetails.Rows(0).Item("APBK_CAPPDATE"), appdate, "dd/MM/yyyy")
                         ' The booked date is combined with the current clock time in 12-hour form,
                         ' so a booking converted at 14:15:09 gets "... 02:15:09 PM".
                         .VisitDate = appdate & " " & TimeOfDay.ToString("hh:mm:ss tt")
-                        .PatientNo = dtAppointmenitDetails.Rows(0).Item("APBK_PTNO").ToString()
+                        .PatientNo = dtAppointmentDetails.Rows(0).Item("APBK_PTNO").ToString()
                     End With
                     With objVisitDto
-                        objVisitDto.DoctorCode = dtAppointmenitDetails.Rows(0).Item("APBK_DOCTORCODE").ToString()
-                        objVisitDto.cs_Code = dtAppointmenitDetails.Rows(0).Item("APBK_SESSIONCODE").ToString()
+                        objVisitDto.DoctorCode = dtAppointmentDetails.Rows(0).Item("APBK_DOCTORCODE").ToString()
+                        objVisitDto.cs_Code = dtAppointmentDetails.Rows(0).Item("APBK_SESSIONCODE").ToString()
                         .HospitalCode = Session("HoCode")
 
                         .UserCode = Session("UserCode")
                         .us_Code = Session("UserCode")
                         .cn_Code = Session("OpCounter")
                         .vsc_Type = "D"
-                        .rpc_sLno = dtAppointmenitDetails.Rows(0).Item("RPC_SLNO")
+                        .rpc_sLno = dtAppointmentDetails.Rows(0).Item("RPC_SLNO")
                         .vsc_Machine = System.Net.Dns.GetHostName
                         .vsc_OsUser = System.Environment.UserName
                         objVisitDto.vsc_Module = "OP"
@@ -361,13 +361,13 @@ Public Class AppointmentList
                         .SchemeCode = ""
                         .App_BkSlno = bkslno
                         .telecons = telecons
-                        .pt_No = dtAppointmenitDetails.Rows(0).Item("APBK_PTNO").ToString()
+                        .pt_No = dtAppointmentDetails.Rows(0).Item("APBK_PTNO").ToString()
                         objVisitDto.vsc_OpdCode = CStr(Session("OPDCode"))
 
                     End With
                     objReceiptDTO.MultiHospitalCode = CStr(Session("HOCode"))
                     objReceiptDTO.Us_Code = CStr(Session("UserCode"))
-                    dtRegDetl = objRegBLL.OPReceiptDetail(dtAppointmenitDetails.Rows(0).Item("RPC_SLNO").ToString(), objVisitDto.PatientNo, "")
+                    dtRegDetl = objRegBLL.OPReceiptDetail(dtAppointmentDetails.Rows(0).Item("RPC_SLNO").ToString(), objVisitDto.PatientNo, "")
                     If dtRegDetl IsNot Nothing AndAlso dtRegDetl.Rows.Count > 0 Then
                         ' Any receipt line with code CN marks the consultation fee as renewed. If
                         ' the receipt lookup is empty, the Rows(0) read further down throws and
