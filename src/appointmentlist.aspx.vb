@@ -38,7 +38,7 @@ Public Class AppointmentList
     Dim _SettingsBLL As New SettingsBLL
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         _genFun.CheckSession()
-        Dim icSessionSwitch As Integer
+        Dim intAutoRefresh As Integer
         Dim _intAppID As Integer
         Dim _strHoCode As String = Session("HoCode")
         Dim cris As New Criteria
@@ -72,13 +72,13 @@ Public Class AppointmentList
             End If
         End If
         'Start- Document Life Cycle Correction 
-        icSessionSwitch = 0
-        icSessionSwitch = ConfigurationManager.AppSettings("AppointmentListAutoRefresh")
-        If (IsNothing(icSessionSwitch)) Then
-            icSessionSwitch = 0
+        intAutoRefresh = 0
+        intAutoRefresh = ConfigurationManager.AppSettings("AppointmentListAutoRefresh")
+        If (IsNothing(intAutoRefresh)) Then
+            intAutoRefresh = 0
         End If
         ' Only the value 1 sets the flag. Any other value leaves hdnPageAutoRefresh as it was.
-        If (icSessionSwitch = 1) Then
+        If (intAutoRefresh = 1) Then
             'custome jscript internal for back button click
             hdnPageAutoRefresh.Value = "Y"
         End If
